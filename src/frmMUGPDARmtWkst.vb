@@ -6,7 +6,7 @@ Public Class frmMUGPDARmtWkst
     ''' <summary>
     ''' Ends with a backslash. Every file and directory name below is appended directly to it.
     ''' </summary>
-    Private m_sPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\"
+    Private m_sPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\"
     Private m_sFPMatcher As String = ""
 
     Private m_oDevice As New MUGPDAClass.clsDevice
@@ -351,7 +351,9 @@ L0:
     End Sub
 
     Private Sub mnuFileExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileExit.Click
-        Application.Exit()
+        ' Posted, not called: under Mono, Application.Exit inside Load disposes the form that
+        ' Application.Run is still showing.
+        BeginInvoke(New MethodInvoker(AddressOf Application.Exit))
     End Sub
 
 
