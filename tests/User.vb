@@ -20,17 +20,33 @@ Public Module User
                                     Dim oForm As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
                                     iTicks += 1
                                     If iStep < oSteps.Length AndAlso oForm IsNot Nothing AndAlso oSteps(iStep)(oForm) Then iStep += 1
-                                    ' A program that waits for a step that never comes is closed.
-                                    If iTicks = 300 Then Application.Exit()
+                                    ' A program that waits for a step that never comes is closed, window by window.
+                                    If iTicks >= 300 AndAlso oForm IsNot Nothing Then oForm.Close()
                                 End Sub
         oTimer.Start()
         frmMUGPDARmtWkst.Main()
         oTimer.Dispose()
         Assert.Equal(oSteps.Length, iStep)
+        Assert.True(iTicks < 300, "The program did not end.")
     End Sub
 
     Public Function MainForm(ByVal oForm As Form) As frmMUGPDARmtWkst
         Return TryCast(oForm, frmMUGPDARmtWkst)
+    End Function
+
+    ''' <summary>A step that presses a button of the main window.</summary>
+    Public Function ClickMain(ByVal sButton As String) As Func(Of Form, Boolean)
+        Return Function(oForm) MainForm(oForm) IsNot Nothing AndAlso Press(oForm, sButton)
+    End Function
+
+    ''' <summary>A step that notes all texts of the record window and closes it.</summary>
+    Public Function ReadRecord(ByVal oTexts As List(Of String)) As Func(Of Form, Boolean)
+        Return Function(oForm)
+                   If oForm.Text.StartsWith("Record ") = False Then Return False
+                   oTexts.AddRange(Controls(oForm).Select(Function(c) c.Text))
+                   oForm.Close()
+                   Return True
+               End Function
     End Function
 
     ''' <summary>The text of a message box, Nothing for any other window.</summary>
