@@ -13,6 +13,7 @@ Namespace MUGPDACaptureUI
             Dim oForm As New Form
             Dim txtRecord As New TextBox
             Dim lblID As New Label
+            Dim btnClose As New Button With {.Text = "Close", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.Cancel}
 
             lblID.Text = "ID: " & R_ID
             If FPSearchHit = True Then lblID.Text &= " (fingerprint match)"
@@ -32,6 +33,8 @@ Namespace MUGPDACaptureUI
                 .Text = "Record " & R_ID
                 .Controls.Add(txtRecord)
                 .Controls.Add(lblID)
+                .Controls.Add(btnClose)
+                .CancelButton = btnClose
                 .StartPosition = FormStartPosition.CenterScreen
                 .Size = New System.Drawing.Size(240, 280)
                 .ShowDialog()

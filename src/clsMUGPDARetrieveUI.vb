@@ -10,6 +10,7 @@ Namespace MUGPDARetrieveUI
         Private m_oForm As New Form
         Private WithEvents lstRecords As New ListBox
         Private WithEvents btnOpen As New Button
+        Private btnClose As New Button With {.Text = "Close", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.Cancel}
 
         Public Sub Display()
             Dim sPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\ldb"
@@ -29,6 +30,8 @@ Namespace MUGPDARetrieveUI
                 .Text = "Local Records"
                 .Controls.Add(lstRecords)
                 .Controls.Add(btnOpen)
+                .Controls.Add(btnClose)
+                .CancelButton = btnClose
                 .StartPosition = FormStartPosition.CenterScreen
                 .Size = New System.Drawing.Size(240, 280)
                 .ShowDialog()
