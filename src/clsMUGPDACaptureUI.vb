@@ -10,7 +10,6 @@ Namespace MUGPDACaptureUI
 
         Public Sub Display()
             Dim sFile As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\ldb\" & R_ID & ".ldb"
-            Dim oForm As New Form
             Dim txtRecord As New TextBox
             Dim lblID As New Label
             Dim btnClose As New Button With {.Text = "Close", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.Cancel}
@@ -29,17 +28,11 @@ Namespace MUGPDACaptureUI
                 txtRecord.Text = "Local record does not exist (" & sFile & ")."
             End If
 
-            With oForm
-                .Text = "Record " & R_ID
-                .Controls.Add(txtRecord)
-                .Controls.Add(lblID)
-                .Controls.Add(btnClose)
-                .CancelButton = btnClose
-                .StartPosition = FormStartPosition.CenterScreen
-                .Size = New System.Drawing.Size(240, 280)
-                .ShowDialog()
-                .Dispose()
-            End With
+            Using oForm As New Form With {.Text = "Record " & R_ID, .CancelButton = btnClose, _
+                .StartPosition = FormStartPosition.CenterScreen, .Size = New System.Drawing.Size(240, 280)}
+                oForm.Controls.AddRange(New Control() {txtRecord, lblID, btnClose})
+                oForm.ShowDialog()
+            End Using
         End Sub
     End Class
 

@@ -28,9 +28,7 @@ Namespace MUGPDARetrieveUI
 
             With m_oForm
                 .Text = "Local Records"
-                .Controls.Add(lstRecords)
-                .Controls.Add(btnOpen)
-                .Controls.Add(btnClose)
+                .Controls.AddRange(New Control() {lstRecords, btnOpen, btnClose})
                 .CancelButton = btnClose
                 .StartPosition = FormStartPosition.CenterScreen
                 .Size = New System.Drawing.Size(240, 280)
