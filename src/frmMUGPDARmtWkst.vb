@@ -168,7 +168,7 @@ L0:
 
         Dim sFinger As String
         Dim bResult As Boolean
-        Dim bVerfication As Boolean
+        Dim bVerification As Boolean
         Dim eImageType As MUGPDAIFImportUI.clsIFImportUI.MUGPDAImageType
         Dim iCtr As Integer
         Dim lRC As Integer
@@ -244,7 +244,7 @@ L0:
             End If
 
             ' Starts false so that an empty candidate list ends in the no-match response.
-            bVerfication = False
+            bVerification = False
 
             If sFileNames.Length > 0 Then
                 For iCtr = LBound(sFileNames) To UBound(sFileNames)
@@ -263,14 +263,14 @@ L0:
                     End If
 
                     If m_sFPMatcher <> "Cogent" Then
-                        lRC = .VerifyTemplatesFromFiles(sFPImageTemplateFile, sFileName, bVerfication)
+                        lRC = .VerifyTemplatesFromFiles(sFPImageTemplateFile, sFileName, bVerification)
                         If lRC <> 0 Then
                             m_oMUGPDADisplayStatus.HideStatus()
                             MsgBox(.LastError, MsgBoxStyle.OkOnly, Me.Text)
                             Exit Sub
                         End If
                     ElseIf m_sFPMatcher = "Cogent" Then
-                        lRC = .VerifyFingerFromFile(sFPImageFile, bVerfication)
+                        lRC = .VerifyFingerFromFile(sFPImageFile, bVerification)
                         If lRC <> 0 Then
                             m_oMUGPDADisplayStatus.HideStatus()
                             MsgBox(.LastError, MsgBoxStyle.OkOnly, Me.Text)
@@ -278,7 +278,7 @@ L0:
                         End If
                     End If
 
-                    If bVerfication = True Then
+                    If bVerification = True Then
                         ' Cuts the record tag out of a full template path, assuming the finger
                         ' code is exactly two characters. Example: with m_sPath "\App\", the file
                         ' "\App\ldb\1234.ldb.02.bmp.tmpl" is 29 characters long. The prefix
@@ -295,12 +295,12 @@ L0:
         m_oMUGPDADisplayStatus.HideStatus()
 
         ' This path also covers the case where no template exists for the finger.
-        If bVerfication = False Then
+        If bVerification = False Then
             With New MUGPDAFingerVerifyResponse.clsMUGPDAFingerVerifyResponse
                 .Display(MUGPDAFingerVerifyResponse.clsMUGPDAFingerVerifyResponse.FingerVerifyType.mugpdaNoMatch, _
                     False, Nothing)
             End With
-        ElseIf bVerfication = True Then
+        ElseIf bVerification = True Then
             oMUGPDACaptureUI = New MUGPDACaptureUI.clsMUGPDACaptureUI
             With oMUGPDACaptureUI
                 ' Opens the matched local record by the tag taken from the template file name.
