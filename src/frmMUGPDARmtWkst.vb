@@ -169,7 +169,6 @@ L0:
         Dim sFinger As String
         Dim bResult As Boolean
         Dim bVerification As Boolean
-        Dim eImageType As MUGPDAIFImportUI.clsIFImportUI.MUGPDAImageType
         Dim iCtr As Integer
         Dim lRC As Integer
         Dim oMUGPDACaptureUI As MUGPDACaptureUI.clsMUGPDACaptureUI
@@ -178,8 +177,6 @@ L0:
         Dim sFileName As String
         Dim sFileNames() As String
         Dim sTag As String
-        Dim oMUGPDAFingerVerifyResponse As MUGPDAFingerVerifyResponse.clsMUGPDAFingerVerifyResponse
-        Dim oMUGPDAFPMatcher As MUGPDAFPMatcher.clsMUGPDAFPMatcher
 
         oCapture = New MUGPDAImportUI.clsImportUI
         With oCapture
@@ -202,7 +199,6 @@ L0:
         ' The byte array is filled only because ReturnImageByteArrayToCaller was set before
         ' Display.
         yaImageByteArray = oCapture.ImageByteArray
-        eImageType = oCapture.ImageType
 
         sFinger = oCapture.Finger
 
